@@ -592,4 +592,34 @@ Module PartsData
         DelALL_PartsCosts(RecordID)
         DelALL_Compare(RecordID)
     End Sub
+
+    ''' <summary>
+    ''' Returns the image stored in the given column of the query's first row, or Nothing when there
+    ''' is no row or the column is NULL.
+    ''' </summary>
+    Public Function GetDBImage(ByVal strSql As String, ByVal TableName As String, ByVal ColumnName As String, ByVal strConn As String) As Image
+        Dim oDataAdapter As New SqlClient.SqlDataAdapter(strSql, strConn)
+        Dim oDataTable As New DataTable(TableName)
+        oDataAdapter.Fill(oDataTable)
+        If oDataTable.Rows.Count < 1 OrElse IsDBNull(oDataTable.Rows(0)(ColumnName)) Then Return Nothing
+        Return Image.FromStream(New IO.MemoryStream(CType(oDataTable.Rows(0)(ColumnName), Byte())))
+    End Function
+
+    ''' <summary>
+    ''' Adds the ModSettings row of module 3000 with default captions for the user group and the
+    ''' eight user fields.
+    ''' </summary>
+    Public Sub CreateSettings()
+        Dim strSql As String = "INSERT INTO ModSettings (ModuleNo, UserGroup, User1, User2, User3, User4, User5, User6, User7, User8) VALUES (@ModuleNo, @UserGroup, @User1, @User2, @User3, @User4, @User5, @User6, @User7, @User8)"
+        Using oConnection As New SqlClient.SqlConnection(MainConnect())
+            Dim oCommand As New SqlClient.SqlCommand(strSql, oConnection)
+            oCommand.Parameters.AddWithValue("@ModuleNo", "3000")
+            oCommand.Parameters.AddWithValue("@UserGroup", "User Fields")
+            For i As Integer = 1 To 8
+                oCommand.Parameters.AddWithValue("@User" & i, "User Field " & i)
+            Next
+            oConnection.Open()
+            oCommand.ExecuteNonQuery()
+        End Using
+    End Sub
 End Module

@@ -448,7 +448,7 @@ Module modLabels
 
         sSQL = "SELECT * FROM Inventory WHERE UniqueID = '" & UID.ToString & "'"
 
-        cmdMain = New SqlClient.SqlDataAdapter(sSQL, connMain)
+        cmdMain = New SqlClient.SqlDataAdapter(sSQL, MainConnect())
         dMain = New MCMainDataSet
         Try
             cmdMain.Fill(dMain, "Inventory")
@@ -478,7 +478,7 @@ Module modLabels
         ' build the update command.
         sSQL = "SELECT UniqueID, Selected FROM Inventory WHERE UniqueID = '" & UID.ToString & "'"
 
-        cmdMain = New SqlClient.SqlDataAdapter(sSQL, connMain)
+        cmdMain = New SqlClient.SqlDataAdapter(sSQL, MainConnect())
         dMain = New MCMainDataSet
         cmdMain.Fill(dMain, "Inventory")
         Dim PID As String = UID.ToString
@@ -508,7 +508,7 @@ ProcError:
     Private Sub ClearSelected__(ByVal UID As Guid)
         Dim strSQL As String = "SELECT UniqueID, Selected FROM Inventory WHERE UniqueID = '" & UID.ToString & "'"
 
-        Using conn As New SqlClient.SqlConnection(connMain)
+        Using conn As New SqlClient.SqlConnection(MainConnect())
 
             Dim da As New SqlClient.SqlDataAdapter
             da.SelectCommand = New SqlClient.SqlCommand(strSQL, conn)
@@ -538,7 +538,7 @@ ProcError:
 
         sSQL = "SELECT * FROM Inventory WHERE Selected = 'True' ORDER BY Description"
 
-        cmd = New SqlClient.SqlDataAdapter(sSQL, connMain)
+        cmd = New SqlClient.SqlDataAdapter(sSQL, MainConnect())
         dMain = New MCMainDataSet
         cmd.Fill(dMain, "Inventory")
         Dim NoOfRecords As Integer = dMain.Inventory.Rows.Count

@@ -144,7 +144,7 @@ Module modc1PartsReports
     Public Sub PrintInventoryItem(ByVal PartGuid As Guid, Optional showPreview As Boolean = True, Optional qwkPrint As Boolean = False)
         Dim sqlInfo As String = "SELECT * FROM Inventory WHERE UniqueID = '" & PartGuid.ToString & "'"
 
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
         Dim reader As SqlDataReader
 
         Try
@@ -454,7 +454,7 @@ Module modc1PartsReports
         sqlInfo = "SELECT * FROM Inventory WHERE UniqueID = '" & PartGuid.ToString & "'"
         ' Each data row opens its own connection and runs its own query by UniqueID. A report of N
         ' parts costs N extra round trips on top of the caller's query.
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
 
         Try
             sqlConnection1.Open()
@@ -583,7 +583,7 @@ Module modc1PartsReports
         If Trim(rptSQL) = "" Then Exit Sub
         Dim reader As SqlDataReader
 
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
 
         Try
             sqlConnection1.Open()
@@ -743,7 +743,7 @@ Module modc1PartsReports
         If PartGuid = Guid.Empty Then Exit Function
 
         sqlInfo = "SELECT * FROM Inventory WHERE UniqueID = '" & PartGuid.ToString & "'"
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
 
         Try
             sqlConnection1.Open()
@@ -863,7 +863,7 @@ Module modc1PartsReports
 
     Public Sub MovementReport(ByVal rptSQL As String, Optional ByVal rptTitle As String = "Parts Movement Report")
 
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
         'Open the connection
         Try
             sqlConnection1.Open()
@@ -1102,7 +1102,7 @@ Module modc1PartsReports
     End Sub
 
     Public Sub CheckoutReport(ByVal rptSQL As String, Optional ByVal rptTitle As String = "Parts Movement Report")
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
         'Open the connection
         Try
             sqlConnection1.Open()
@@ -1160,7 +1160,7 @@ Module modc1PartsReports
 
     Public Sub GroupsReport(ByVal rptSQL As String, Optional ByVal rptTitle As String = "Parts Group Report")
 
-        Dim sqlConnection1 = New SqlConnection(connMain)
+        Dim sqlConnection1 = New SqlConnection(MainConnect())
         'Open the connection
         Try
             sqlConnection1.Open()
