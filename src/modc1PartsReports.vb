@@ -848,7 +848,7 @@ Module modc1PartsReports
             End If
             tbl.Cells(tRow, 15).SpanCols = 2
 
-            If partRow("OnOrder") = tRow Then
+            If partRow("OnOrder") = True Then
                 RndrCell(tbl, tRow, 17, "Yes", 8, False, "Left", "None")
             Else
                 RndrCell(tbl, tRow, 17, " ", 8, False, "Left", "None")
