@@ -108,8 +108,6 @@ Namespace DevExpress.XtraBars.Ribbon
         Private Const ButtonHeight As Integer = 76
         Private Const ButtonTop As Integer = 24
         Private ReadOnly tips As New ToolTip
-        Private initializing As Boolean
-        Private built As Boolean
 
         Public Sub New()
             BackColor = SystemColors.ControlLight
@@ -126,17 +124,12 @@ Namespace DevExpress.XtraBars.Ribbon
         Public Property ShowApplicationButton As Utils.DefaultBoolean = Utils.DefaultBoolean.Default
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-            initializing = True
         End Sub
 
+        ' The designer sets the items' captions and the groups after adding the items, so the
+        ' buttons are made once it is done.
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            initializing = False
             BuildButtons()
-        End Sub
-
-        Protected Overrides Sub OnCreateControl()
-            If Not built AndAlso Not initializing Then BuildButtons()
-            MyBase.OnCreateControl()
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
@@ -148,11 +141,7 @@ Namespace DevExpress.XtraBars.Ribbon
             Dim shown As New List(Of BarItem)
             Dim x As Integer = 6
 
-            built = True
             SuspendLayout()
-            Do While Controls.Count > 0
-                Controls(0).Dispose()
-            Loop
             For Each page As RibbonPage In Pages
                 AddCaption(page.Text, x, 4, ButtonWidth * 2, ContentAlignment.MiddleLeft)
                 For Each group As RibbonPageGroup In page.Groups

@@ -25,7 +25,7 @@ Namespace DevExpress.XtraEditors.Controls
         End Sub
     End Class
 
-    ' A ComboBoxEdit's entries; every change is passed on to the drop-down list.
+    ' A ComboBoxEdit's entries; each added entry is passed on to the drop-down list.
     Public Class ComboBoxItemCollection
         Inherits Collection(Of Object)
 
@@ -44,24 +44,6 @@ Namespace DevExpress.XtraEditors.Controls
         Protected Overrides Sub InsertItem(index As Integer, item As Object)
             MyBase.InsertItem(index, item)
             owner.Items.Insert(index, item)
-            owner.SyncSelection()
-        End Sub
-
-        Protected Overrides Sub SetItem(index As Integer, item As Object)
-            MyBase.SetItem(index, item)
-            owner.Items(index) = item
-            owner.SyncSelection()
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            owner.Items.RemoveAt(index)
-            owner.SyncSelection()
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            owner.Items.Clear()
             owner.SyncSelection()
         End Sub
     End Class
