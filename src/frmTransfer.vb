@@ -30,6 +30,7 @@ Public Class frmTransfer
 
     Private Sub ClearFields()
         txtRemDecription.Text = ""
+        txtRemDecription.Tag = Nothing
         txtRemInStock.Text = ""
         txtRemManufactuer.Text = ""
         txtRemPartNo.Text = ""
@@ -284,7 +285,7 @@ Public Class frmTransfer
         If Val(Me.calTranferAmt.EditValue) < 1 Then
             MessageBox.Show("The transfer amount can not be less than one.", "Perform Transfer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
-        ElseIf Trim(txtRemDecription.Text) = "" Then
+        ElseIf Trim(txtRemDecription.Text) = "" Or txtRemDecription.Tag Is Nothing Then
             MessageBox.Show("It appears that you are not connected to a remote database, or no matching record was found.", "Perform Transfer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
@@ -297,12 +298,12 @@ Public Class frmTransfer
 
         ' Index 0 is "Transfer Local to Remote": the remote row gains the quantity and the local
         ' row loses it. The amount becomes an Integer with banker's rounding, so 2.5 moves 2 and
-        ' 3.5 moves 4.
+        ' 3.5 moves 4. The local row changes only when the remote one did.
         If Me.cboTransferType.SelectedIndex = 0 Then
-            UpdateRemote(txtConnection.Text, txtRemDecription.Tag, Me.calTranferAmt.EditValue, True)
+            If Not UpdateRemote(txtConnection.Text, txtRemDecription.Tag, Me.calTranferAmt.EditValue, True) Then Exit Sub
             UpdateLocal(Me.calTranferAmt.EditValue, False)
         Else
-            UpdateRemote(txtConnection.Text, txtRemDecription.Tag, Me.calTranferAmt.EditValue, False)
+            If Not UpdateRemote(txtConnection.Text, txtRemDecription.Tag, Me.calTranferAmt.EditValue, False) Then Exit Sub
             UpdateLocal(Me.calTranferAmt.EditValue, True)
         End If
 

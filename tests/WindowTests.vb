@@ -182,13 +182,26 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Transfer_RefusesAmountUnderOne_BlankRemote_AndTheSameConnection()
+    Public Sub Transfer_RefusesAmountUnderOne_NoRemoteRecord_AndTheSameConnection()
         Assert.Contains("not connected to a remote database", Transfer(0, "3", search:=False))
         Assert.Contains("can not be less than one", Transfer(0, "0.4"))
+        w.cboSearchField.SelectedIndex = 1
+        Assert.Contains("no matching record was found", Transfer(0, "3"))
+        w.cboSearchField.SelectedIndex = 0
         w.txtConnection.Text = local
         Assert.Contains("The source and designation connections are the same", Transfer(0, "3"))
         Assert.Equal({25.0, 5.0}, {Stock(local, part), Stock(remote, remotePart)})
         Assert.Equal(0, Count(local, "Parts_Move", "1 = 1") + Count(remote, "Parts_Move", "1 = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub Transfer_LeavesLocalStockWhenTheRemoteUpdateFails()
+        Sql(remote, "UPDATE Inventory SET InStockQty = NULL")
+        Dim shown As String = Transfer(0, "3")
+        Assert.StartsWith("Update Remote (Save)", shown)
+        Assert.DoesNotContain("Transfer is complete", shown)
+        Assert.Equal(25.0, Stock(local, part))
+        Assert.Equal(0, Count(local, "Parts_Move", "1 = 1"))
     End Sub
 
     <Fact>
