@@ -69,37 +69,43 @@ Public Class frmTransfer
             Exit Sub
         End Try
 
-        cmd = New System.Data.SqlClient.SqlCommand(sqlString, conn)
-        cmd.Parameters.AddWithValue("@SearchValue", strSearch)
-        sqlReader = cmd.ExecuteReader()
-        ClearFields()
-        ' When several rows match, only the first one is read.
-        If sqlReader.HasRows Then
-            sqlReader.Read()
+        Try
+            cmd = New System.Data.SqlClient.SqlCommand(sqlString, conn)
+            cmd.Parameters.AddWithValue("@SearchValue", strSearch)
+            sqlReader = cmd.ExecuteReader()
+            ClearFields()
+            ' When several rows match, only the first one is read.
+            If sqlReader.HasRows Then
+                sqlReader.Read()
 
-            If Not IsDBNull(sqlReader("Reference")) Then txtRemReference.Text = sqlReader("Reference")
-            If Not IsDBNull(sqlReader("Description")) Then txtRemDecription.Text = sqlReader("Description")
-            If Not IsDBNull(sqlReader("Manufacturer")) Then txtRemManufactuer.Text = sqlReader("Manufacturer")
-            If Not IsDBNull(sqlReader("PartNo")) Then txtRemPartNo.Text = sqlReader("PartNo")
+                If Not IsDBNull(sqlReader("Reference")) Then txtRemReference.Text = sqlReader("Reference")
+                If Not IsDBNull(sqlReader("Description")) Then txtRemDecription.Text = sqlReader("Description")
+                If Not IsDBNull(sqlReader("Manufacturer")) Then txtRemManufactuer.Text = sqlReader("Manufacturer")
+                If Not IsDBNull(sqlReader("PartNo")) Then txtRemPartNo.Text = sqlReader("PartNo")
 
-            If Not IsDBNull(sqlReader("InStockQty")) Then txtRemInStock.Text = sqlReader("InStockQty").ToString
-            If Not IsDBNull(sqlReader("UnitType")) Then txtRemUnitType.Text = sqlReader("UnitType")
-            ' The Tag holds the remote UniqueID. btnPerformTransfer passes it to UpdateRemote as
-            ' the record to change.
-            txtRemDecription.Tag = sqlReader("UniqueID")
-            If Not IsDBNull(sqlReader("Location")) Then
-                ' Cut to 30 characters. UpdateLocal logs this text with the local movement.
-                Storage = Mid(sqlReader("Location"), 1, 30)
+                If Not IsDBNull(sqlReader("InStockQty")) Then txtRemInStock.Text = sqlReader("InStockQty").ToString
+                If Not IsDBNull(sqlReader("UnitType")) Then txtRemUnitType.Text = sqlReader("UnitType")
+                ' The Tag holds the remote UniqueID. btnPerformTransfer passes it to UpdateRemote as
+                ' the record to change.
+                txtRemDecription.Tag = sqlReader("UniqueID")
+                If Not IsDBNull(sqlReader("Location")) Then
+                    ' Cut to 30 characters. UpdateLocal logs this text with the local movement.
+                    Storage = Mid(sqlReader("Location"), 1, 30)
+                Else
+                    Storage = "Location Unknown"
+                End If
+
             Else
-                Storage = "Location Unknown"
+                txtRemDecription.Text = "No matching record found"
             End If
-
-        Else
-            txtRemDecription.Text = "No matching record found"
-        End If
-        ' close the reader and the connection
-        sqlReader.Close()
-        conn.Close()
+        Catch ex As Exception
+            ClearFields()
+            MessageBox.Show(ex.Message + vbCrLf & vbCrLf & sqlString & vbCrLf & strConn, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            ' close the reader and the connection
+            If sqlReader IsNot Nothing Then sqlReader.Close()
+            conn.Close()
+        End Try
     End Sub
 
     Private Sub frmTransfer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -177,6 +183,7 @@ Public Class frmTransfer
                 FileOpen(tmpDraw, SaveFileDialog1.FileName, OpenMode.Output)
             Catch Ex As Exception
                 MessageBox.Show("The selected file could not be saved." + vbCrLf + Ex.Message, "Save File", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             Finally
                 FileClose(tmpDraw)
             End Try

@@ -140,7 +140,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub FindMatch_EachFieldReadsItsOwnColumn_AndNoMatchSaysSo()
+    Public Sub FindMatch_EachFieldReadsItsOwnColumn_NoMatchSaysSo_AndAQueryErrorIsShown()
         Add(remote, "Inventory", "Description", "Hex Bolt", "PartNo", "D-1", "InStockQty", 1)
         Add(remote, "Inventory", "Reference", "R-8", "PartNo", "R-1", "InStockQty", 2)
         Open().txtConnection.Text = remote
@@ -155,6 +155,13 @@ Public Class WindowTests
         Sql(remote, "DELETE FROM Inventory")
         w.btnSearch.PerformClick()
         Assert.Equal("No matching record found|||||", RemoteFields())
+
+        Sql(remote, "DROP TABLE Inventory")
+        Using m As New Modals()
+            w.btnSearch.PerformClick()
+            Assert.StartsWith("Open Data Reader", m.Text)
+        End Using
+        Assert.Equal("|||||", RemoteFields())
     End Sub
 
     <Fact>
