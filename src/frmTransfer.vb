@@ -232,7 +232,7 @@ Public Class frmTransfer
         Dim cb As System.Data.SqlClient.SqlCommandBuilder
         Dim FullData As DataSet
         Dim FilteredData As DataRow()
-        Dim curCount As Integer
+        Dim curCount As Double
         Dim OpCode As String
         Dim Result As Boolean = False
         Dim tmpStorage As String = "Location Unknown"
@@ -323,7 +323,7 @@ Public Class frmTransfer
     End Sub
     Private Sub UpdateLocal(Qty As Integer, AddQty As Boolean)
         Dim drv As DataRowView
-        Dim curCount As Integer
+        Dim curCount As Double
         Dim OpCode As String
 
         If bsInventory.Count > 0 Then

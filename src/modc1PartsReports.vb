@@ -410,7 +410,7 @@ Module modc1PartsReports
         Dim partPrice As Double = 0
         Dim partTotal As Double
         Dim totalPrice As Double = 0
-        Dim rowPartQty As Integer
+        Dim rowPartQty As Double
         Dim rowPrice As Double
         Dim rowTotalPrice As Double = 0.00
         Dim strSQL As String
@@ -509,10 +509,8 @@ Module modc1PartsReports
             rowPartQty = 0
             If Not IsDBNull(partRow("InStockQty")) Then
                 RndrCell(tbl, tRow, 8, FormatNumber(partRow("InStockQty"), 1), 8, False, "Right", "None")
-                ' rowPartQty is an Integer, so a fractional InStockQty is rounded to a whole
-                ' number, with halves going to even, before it is used in the extended cost. The
-                ' On Hand cell above still shows the unrounded value. For example, 2.5 on hand at
-                ' 4.00 gives an extended cost of 8.00, while 3.5 at 4.00 gives 16.00.
+                ' The extended cost uses the On Hand quantity, fractions included. For example,
+                ' 2.5 on hand at 4.00 gives an extended cost of 10.00.
                 rowPartQty = partRow("InStockQty")
             Else
                 RndrCell(tbl, tRow, 8, "0", 8, False, "Right", "None")
@@ -1026,11 +1024,9 @@ Module modc1PartsReports
         tbl.Cells(tRow, 0).SpanCols = 2
 
         tDesc = " "
-        Dim Qty As Integer = 0
+        Dim Qty As Double = 0
         If Not IsDBNull(rdr("Qty")) Then
             tDesc = FormatNumber(rdr("Qty"), 1)
-            ' Qty is an Integer, so a fractional quantity is rounded before it goes into the
-            ' Total, with halves going to even.
             Qty = rdr("Qty")
         End If
         RndrCell(tbl, tRow, 2, tDesc, 8, False, "Center", "None")

@@ -40,14 +40,14 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub ExtendedCost_UsesTheWholeQuantity_AndZeroForNoPrice()
+    Public Sub ExtendedCost_UsesTheOnHandQuantity_AndZeroForNoPrice()
         Sql(local, "DELETE FROM Inventory")
         Add(local, "Inventory", "PartNo", "A", "InStockQty", 2.5, "UnitPrice", 4)
         Add(local, "Inventory", "PartNo", "B", "InStockQty", 3.5, "UnitPrice", 4)
         Add(local, "Inventory", "PartNo", "C", "InStockQty", 3, "UnitPrice", 0)
         Dim rows As List(Of String) = Preview("InventoryReport", "SELECT UniqueID FROM Inventory ORDER BY PartNo").Rows
-        Assert.Contains("A|2.5|0|0|0|4.00|8.00", rows)
-        Assert.Contains("B|3.5|0|0|0|4.00|16.00", rows)
+        Assert.Contains("A|2.5|0|0|0|4.00|10.00", rows)
+        Assert.Contains("B|3.5|0|0|0|4.00|14.00", rows)
         Assert.Contains("C|3.0|0|0|0|0.00|0", rows)
     End Sub
 
@@ -92,8 +92,10 @@ Public Class ReportTests
     <Fact>
     Public Sub J16_CheckoutReportPricesEachCheckout()
         Add(local, "Parts_Move", "ParentID", part, "Date", New Date(2026, 3, 5), "ActivityType", "Checkout", "Qty", 3, "UserName", "Bob", "Account", "A-100")
+        Add(local, "Parts_Move", "ParentID", part, "Date", New Date(2026, 3, 6), "ActivityType", "Checkout", "Qty", 2.4, "UserName", "Bob", "Account", "A-100")
         Dim rows As List(Of String) = Preview("CheckoutReport", "SELECT m.Date, m.Qty, i.Reference, i.Description, i.PartNo, m.Account AS XAcct, " &
                                               "m.ActivityType, m.UserName, i.UnitPrice FROM Parts_Move m JOIN Inventory i ON i.UniqueID = m.ParentID").Rows
         Assert.Contains("3/5/2026|3.0|R-8|Hex Bolt|PN-8|A-100|Checkout|Bob|1.25|3.75", rows)
+        Assert.Contains("3/6/2026|2.4|R-8|Hex Bolt|PN-8|A-100|Checkout|Bob|1.25|3.00", rows)
     End Sub
 End Class

@@ -176,14 +176,16 @@ Public Class WindowTests
 
     <Fact>
     Public Sub J7_TransferMovesStockBothWaysAndLogsEachSide()
+        Sql(local, "UPDATE Inventory SET InStockQty = 25.5")
+        Sql(remote, "UPDATE Inventory SET InStockQty = 5.5")
         Assert.Contains("Transfer is complete", Transfer(0, "3"))
-        Assert.Equal({22.0, 8.0}, {Stock(local, part), Stock(remote, remotePart)})
-        Assert.Equal("8", w.txtRemInStock.Text)
+        Assert.Equal({22.5, 8.5}, {Stock(local, part), Stock(remote, remotePart)})
+        Assert.Equal("8.5", w.txtRemInStock.Text)
         Assert.Equal(1, Count(local, "Parts_Move", "ParentID = @p0 AND ActivityType = 'Transfer Out' AND Qty = 3 AND UserName = 'Remote Store'", part))
         Assert.Equal(1, Count(remote, "Parts_Move", "ParentID = @p0 AND ActivityType = 'Transfer In' AND Qty = 3 AND UserName = 'Remote Store'", remotePart))
 
         Transfer(1, "2")
-        Assert.Equal({24.0, 6.0}, {Stock(local, part), Stock(remote, remotePart)})
+        Assert.Equal({24.5, 6.5}, {Stock(local, part), Stock(remote, remotePart)})
         Assert.Equal(1, Count(local, "Parts_Move", "ParentID = @p0 AND ActivityType = 'Transfer In' AND Qty = 2 AND UserName = 'Remote Store'", part))
         Assert.Equal(1, Count(remote, "Parts_Move", "ParentID = @p0 AND ActivityType = 'Transfer Out' AND Qty = 2", remotePart))
     End Sub
