@@ -26,8 +26,13 @@ Module PartsData
         End Try
         Dim oCommand As New SqlClient.SqlCommand(strSql, oConnection)
         ' The reader needs the connection to stay open while rows are read, so the connection is
-        ' not closed in this method.
-        DReader = oCommand.ExecuteReader
+        ' closed with the reader, or here when the statement fails.
+        Try
+            DReader = oCommand.ExecuteReader(CommandBehavior.CloseConnection)
+        Catch
+            oConnection.Close()
+            Throw
+        End Try
         Return DReader
     End Function
 

@@ -268,6 +268,7 @@ Module modLabels
             Dim msg As String
             msg = "Inventory record not returned" & vbCrLf & vbCrLf & imgSql
             MessageBox.Show(msg, "Print Label", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            imgRdr.Close()
             Exit Sub
         End If
         ' Only the first matching row is used.

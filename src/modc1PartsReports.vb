@@ -159,6 +159,7 @@ Module modc1PartsReports
             reader = command.ExecuteReader()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & sqlInfo, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sqlConnection1.Close()
             Exit Sub
         End Try
 
@@ -595,6 +596,7 @@ Module modc1PartsReports
             reader = command.ExecuteReader()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & rptSQL, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sqlConnection1.Close()
             Exit Sub
         End Try
 
@@ -878,6 +880,7 @@ Module modc1PartsReports
             reader = command.ExecuteReader()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & rptSQL, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sqlConnection1.Close()
             Exit Sub
         End Try
 
@@ -1115,6 +1118,7 @@ Module modc1PartsReports
             reader = command.ExecuteReader()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & rptSQL, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sqlConnection1.Close()
             Exit Sub
         End Try
 
@@ -1173,6 +1177,7 @@ Module modc1PartsReports
             reader = command.ExecuteReader()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & rptSQL, "Open Data Reader", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sqlConnection1.Close()
             Exit Sub
         End Try
 
@@ -1372,7 +1377,11 @@ Module modc1PartsReports
 
         ' If no Inventory row has this ID, the sub returns with no report, no message and no
         ' export.
-        If Not reader.HasRows Then Exit Sub
+        If Not reader.HasRows Then
+            reader.Close()
+            sqlConnection1.Close()
+            Exit Sub
+        End If
 
         reader.Read()
 
@@ -1449,6 +1458,9 @@ Module modc1PartsReports
 
         ra.Children.Add(rt)
         doc.Body.Children.Add(ra)
+
+        reader.Close()
+        sqlConnection1.Close()
 
         Dim ppre As New SSTPreview.sstPreview
         Dim ret As Boolean

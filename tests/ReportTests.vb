@@ -28,6 +28,12 @@ Public Class ReportTests
         Dim printed As String = Start("PrintInventoryItem", part.ToString(), "False")
         Assert.Contains("Storage Location: |  |  | Bin 4", printed)
         Assert.Equal(printed, Start("PrintInventoryItem", part.ToString(), "False", "True"))
+
+        ' Two connections at most: a run that left one open would leave the next without one.
+        LanbeRex.My.MySettings.Default("MCMainConnectionString") = local & ";Max Pool Size=2"
+        For run As Integer = 1 To 2
+            Assert.Empty(Preview("PrintInventoryItem", part.ToString(), "False").Seen)
+        Next
     End Sub
 
     <Fact>

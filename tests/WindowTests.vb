@@ -217,10 +217,14 @@ Public Class WindowTests
     Public Sub J8_ReportShowsBothCompaniesTheItemAndTheQuantity()
         Sql(local, "INSERT INTO MainSettings (Company, City) VALUES (@p0, @p1)", "Local Co", "Leeds")
         Sql(remote, "INSERT INTO MainSettings (Company, City) VALUES (@p0, @p1)", "Remote Co", "York")
+        ' Two connections at most: a report that left one open would leave the next without one.
+        LanbeRex.My.MySettings.Default("MCMainConnectionString") = local & ";Max Pool Size=2"
         Open().txtConnection.Text = remote
         w.calTranferAmt.Text = "4"
         Using m As New Modals()
             Modals.Click(w, "Report")
+            Modals.Click(w, "Report")
+            Assert.Equal(2, m.Seen.Count)
             Assert.Contains("Company Tranferred From:|Company Tranferred To:", m.Rows)
             Assert.Contains("Local Co / Leeds,|Remote Co / York,", m.Rows)
             Assert.Contains("Description:|Hex Bolt", m.Rows)
