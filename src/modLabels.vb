@@ -79,6 +79,7 @@ Module modLabels
             .StretchHorz = True
             .StretchVert = True
         End With
+        rt.Cells(r, c).Style.ImageAlign = ia
         Try
             rt.Cells(r, c).Image = LabelImage
         Catch ex As Exception
@@ -140,6 +141,7 @@ Module modLabels
             .StretchHorz = True
             .StretchVert = True
         End With
+        rt.Cells(c, r).Style.ImageAlign = ia
         Try
             rt.Cells(c, r).Image = LabelImage
         Catch ex As Exception
@@ -536,6 +538,7 @@ ProcError:
         Dim dr As DataRow
         Dim dMain As MCMainDataSet
         Dim cBuild As SqlClient.SqlCommandBuilder
+        On Error GoTo ProcError
 
         sSQL = "SELECT * FROM Inventory WHERE Selected = 'True' ORDER BY Description"
 

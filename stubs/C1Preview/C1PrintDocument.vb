@@ -79,6 +79,7 @@ Namespace C1.C1Preview
         Public Property FontSize As Single = 10
         Public Property FontBold As Boolean
         Public Property BackColor As Color = Color.Empty
+        Public Property ImageAlign As New ImageAlign
         Public ReadOnly Property Spacing As New Spacing
         Public ReadOnly Property Borders As New Borders
         Public ReadOnly Property GridLines As New GridLines
