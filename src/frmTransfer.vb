@@ -116,9 +116,6 @@ Public Class frmTransfer
         OpenFile(True)
     End Sub
     Private Sub OpenFile(EraseOld As Boolean)
-        Dim m_Text As String = ""
-        Dim fileData As String = ""
-
         With OpenFileDialog1
             .InitialDirectory = "C:\Maintenance Coordinator NET"
             .CheckFileExists = True
@@ -141,7 +138,6 @@ Public Class frmTransfer
         Else
             Exit Sub
         End If
-        Dim tmpDraw As Integer = FreeFile()
 
         Try
             Using sourceStream As FileStream = File.Open(OpenFileDialog1.FileName, FileMode.Open)
@@ -159,8 +155,6 @@ Public Class frmTransfer
             End Using
         Catch Ex As Exception
             MessageBox.Show("The selected file could not be opened." + vbCrLf + Ex.Message, "Open File", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Finally
-            FileClose(tmpDraw)
         End Try
     End Sub
     Private Sub SaveFile()

@@ -11,8 +11,6 @@ Module modLabels
     ''' </summary>
     Dim LabelImage As Image = Nothing
     Private Sub CreateLabelTable(ByVal doc As C1PrintDocument, ByVal rt As RenderTable)
-        Dim ra As New C1.C1Preview.RenderArea
-
         '   Word documents are created "from scratch".
         '   Just in case, clear the document before adding new content.
         doc.Clear()
@@ -234,7 +232,6 @@ Module modLabels
         Dim labelClearSelected As Boolean
         Dim labelAllSame As Boolean
         Dim labelFirst As Short
-        Dim LabelNo As Short = 1
         Dim NoOfLabels As Short = 10
         Dim PrintAll As Boolean
 
@@ -245,7 +242,6 @@ Module modLabels
             labelClearSelected = labForm.labelClearSelected
             labelAllSame = labForm.labelAllSame
             labelFirst = labForm.labelFirst
-            LabelNo = 1
             NoOfLabels = 10
             ' Any LabelType text other than "30per" gives a 10 label sheet.
             If labForm.LabelType = "30per" Then NoOfLabels = 30
@@ -423,7 +419,6 @@ Module modLabels
         dMain = New MCMainDataSet
         Try
             cmdMain.Fill(dMain, "Inventory")
-            Dim PID As String = UID.ToString
             ' Writes only when the item exists; with no row, nothing is updated.
             If dMain.Tables("Inventory").Rows.Count > 0 Then
                 dr = dMain.Tables("Inventory").Rows(0)
@@ -484,7 +479,6 @@ Module modLabels
         cmdMain = New SqlClient.SqlDataAdapter(sSQL, MainConnect())
         dMain = New MCMainDataSet
         cmdMain.Fill(dMain, "Inventory")
-        Dim PID As String = UID.ToString
         dr = dMain.Inventory.Rows(0)
         dr("Selected") = "False"
         dr.EndEdit()

@@ -408,13 +408,10 @@ Module modc1PartsReports
                                          ByVal tbl As RenderTable, ByVal tRow As Integer, _
                                          Optional ByVal IsHeader As Boolean = False) As Double
 
-        Dim partPrice As Double = 0
-        Dim partTotal As Double
         Dim totalPrice As Double = 0
         Dim rowPartQty As Double
         Dim rowPrice As Double
         Dim rowTotalPrice As Double = 0.00
-        Dim strSQL As String
         Dim partRow As SqlDataReader
         Dim sqlInfo As String
 
@@ -701,13 +698,10 @@ Module modc1PartsReports
                                      ByVal tbl As RenderTable, ByVal tRow As Integer, _
                                      Optional ByVal IsHeader As Boolean = False) As Double
 
-        Dim partPrice As Double = 0
-        Dim partTotal As Double
         Dim totalPrice As Double = 0
         Dim rowPartQty As Integer
         Dim rowPrice As Double
         Dim rowTotalPrice As Double = 0.00
-        Dim strSQL As String
         Dim partRow As SqlDataReader
         Dim sqlInfo As String
 
@@ -1211,7 +1205,7 @@ Module modc1PartsReports
         sqlConnection1.Close()
 
         Dim ppre As New SSTPreview.sstPreview
-        Dim ret As Boolean = ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psPreview, "")
+        ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psPreview, "")
 
     End Sub
 
@@ -1386,7 +1380,6 @@ Module modc1PartsReports
         reader.Read()
 
         Dim ra As New RenderArea
-        Dim PartCount As Integer = 0
         Dim rt As New RenderTable()
         ' The title carries today's date in the short date format, so a reprint shows the day it
         ' was printed.
@@ -1463,14 +1456,13 @@ Module modc1PartsReports
         sqlConnection1.Close()
 
         Dim ppre As New SSTPreview.sstPreview
-        Dim ret As Boolean
 
         ' When PreviewOnly is False, the document is exported to Excel at ExportFile instead of
         ' being previewed.
         If PreviewOnly Then
-            ret = ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psPreview, "")
+            ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psPreview, "")
         Else
-            Dim xlt As Boolean = ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psExcel, ExportFile)
+            ppre.ShowDocument(doc, SSTPreview.sstPreview.pntAction.psExcel, ExportFile)
         End If
 
         ppre = Nothing
