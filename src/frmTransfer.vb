@@ -159,7 +159,7 @@ Public Class frmTransfer
     End Sub
     Private Sub SaveFile()
         Dim strText As String = Trim(txtConnection.Text)
-        Dim tmpDraw As Integer
+        Dim fileNo As Integer
 
         With SaveFileDialog1
             .InitialDirectory = "C:\Maintenance Coordinator NET"
@@ -170,16 +170,16 @@ Public Class frmTransfer
 
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Create or empty the output file.
-            tmpDraw = FreeFile()
+            fileNo = FreeFile()
             Try
                 ' Opening for Output creates or truncates the file, so the stream below writes
                 ' into an empty file.
-                FileOpen(tmpDraw, SaveFileDialog1.FileName, OpenMode.Output)
+                FileOpen(fileNo, SaveFileDialog1.FileName, OpenMode.Output)
             Catch Ex As Exception
                 MessageBox.Show("The selected file could not be saved." + vbCrLf + Ex.Message, "Save File", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             Finally
-                FileClose(tmpDraw)
+                FileClose(fileNo)
             End Try
             ' Open stream to output file. 
             Using sourceStream As FileStream = File.Open(SaveFileDialog1.FileName, FileMode.Open, FileAccess.Write, FileShare.None)
