@@ -21,8 +21,7 @@ Public Class frmTransfer
 
         Connect.Title = "SQL Express Connection"
         If Connect.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim newConnect As String = Connect.ConnectionString
-            txtConnection.Text = newConnect
+            txtConnection.Text = Connect.ConnectionString
         End If
 
         Connect = Nothing
@@ -158,7 +157,6 @@ Public Class frmTransfer
         End Try
     End Sub
     Private Sub SaveFile()
-        Dim strText As String = Trim(txtConnection.Text)
         Dim fileNo As Integer
 
         With SaveFileDialog1
