@@ -92,46 +92,45 @@ Module modLabels
     End Sub
 
     Private Sub Do30Label(ByVal rt As RenderTable, ByVal LabelNo As Short)
-        Dim r As Integer
-        Dim c As Integer = 0
+        Dim c As Integer
+        Dim r As Integer = 0
         '   Add table cells.
         Select Case LabelNo - 1
             Case 0, 1, 2
-                c = 0
+                r = 0
             Case 3, 4, 5
-                c = 7
+                r = 7
             Case 6, 7, 8
-                c = 14
+                r = 14
             Case 9, 10, 11
-                c = 20
+                r = 20
             Case 12, 13, 14
-                c = 27
+                r = 27
             Case 15, 16, 17
-                c = 34
+                r = 34
             Case 18, 19, 20
-                c = 40
+                r = 40
             Case 21, 22, 23
-                c = 47
+                r = 47
             Case 24, 25, 26
-                c = 54
+                r = 54
             Case 27, 28, 29
-                c = 60
+                r = 60
         End Select
-        r = 0
+        c = 0
         Select Case LabelNo - 1
             Case 0, 3, 6, 9, 12, 15, 18, 21, 24, 27
-                r = 1
+                c = 1
             Case 1, 4, 7, 10, 13, 16, 19, 22, 25, 28
-                r = 8
+                c = 8
             Case Else
-                r = 15
+                c = 15
         End Select
-        ' c is used as the row index and r as the column. Rows 0 to 60 and columns 1, 8 and 15 all
-        ' sit inside the 65 x 21 grid, and a 5 row span from row 60 ends on row 64. For example,
-        ' label 14 gives c = 27 and r = 8.
-        rt.Cells(c, r).SpanCols = 5
-        rt.Cells(c, r).SpanRows = 5
-        rt.Cells(c, r).Style.TextAlignVert = AlignVertEnum.Center
+        ' Rows 0 to 60 and columns 1, 8 and 15 all sit inside the 65 x 21 grid, and a 5 row span
+        ' from row 60 ends on row 64. For example, label 14 gives r = 27 and c = 8.
+        rt.Cells(r, c).SpanCols = 5
+        rt.Cells(r, c).SpanRows = 5
+        rt.Cells(r, c).Style.TextAlignVert = AlignVertEnum.Center
 
         Dim ia As New C1.C1Preview.ImageAlign
         With ia
@@ -139,9 +138,9 @@ Module modLabels
             .StretchHorz = True
             .StretchVert = True
         End With
-        rt.Cells(c, r).Style.ImageAlign = ia
+        rt.Cells(r, c).Style.ImageAlign = ia
         Try
-            rt.Cells(c, r).Image = LabelImage
+            rt.Cells(r, c).Image = LabelImage
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Print Label(30)", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
